@@ -1,0 +1,301 @@
+/* A stand-in for the parts of Windows' user32.dll, gdi32.dll and kernel32.dll that the library
+ * declares, for running it under Mono on X11. It is C because Mono's DllImport resolves only native
+ * libraries. It hands drawing on to libgdiplus and windows to Xlib, and holds only entry points that
+ * the library declares. A DC is a libgdiplus graphics (what Mono's Graphics.GetHdc returns); a window
+ * is an X window id, 0 being the root. */
+#include <X11/Xlib.h>
+#include <X11/keysym.h>
+#include <poll.h>
+#include <pthread.h>
+#include <stdint.h>
+#include <stdlib.h>
+
+typedef void *HDC;
+typedef struct { int left, top, right, bottom; } RECT;
+typedef struct { float x, y, width, height; } RectF;
+typedef struct { uint32_t version; void *callback; int no_thread, no_codecs; } StartupInput;
+
+/* libgdiplus */
+int GdiplusStartup(uintptr_t *token, const StartupInput *input, void *output);
+int GdipCreateFromXDrawable_linux(Drawable d, Display *dpy, HDC *graphics);
+int GdipCreateFromHDC(HDC hdc, HDC *graphics);
+int GdipDeleteGraphics(HDC graphics);
+int GdipGetVisibleClipBounds(HDC graphics, RectF *rect);
+int GdipCreateSolidFill(uint32_t argb, void **brush);
+int GdipDeleteBrush(void *brush);
+int GdipFillRectangleI(HDC graphics, void *brush, int x, int y, int width, int height);
+int GdipCreateBitmapFromScan0(int width, int height, int stride, int format, void *scan0, void **bitmap);
+int GdipGetImageGraphicsContext(void *image, HDC *graphics);
+int GdipBitmapGetPixel(void *bitmap, int x, int y, uint32_t *argb);
+int GdipDisposeImage(void *image);
+int BitBlt(HDC dest, int x, int y, int width, int height, HDC src, int xsrc, int ysrc, uint32_t rop);
+
+#define SRCCOPY 0xCC0020
+#define ARGB32 0x26200A
+#define CLR_INVALID 0xFFFFFFFFu
+#define WM_HOTKEY 0x312
+#define WM_PRINTCLIENT 0x317
+
+static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
+static Display *dpy;
+static int x_error;
+
+static Display *display(void)
+{
+    if (!dpy) {
+        uintptr_t token;
+        StartupInput input = { 1, NULL, 0, 0 };
+        dpy = XOpenDisplay(NULL);
+        GdiplusStartup(&token, &input, NULL);
+    }
+    return dpy;
+}
+
+static Window window(unsigned long hwnd) { return hwnd ? hwnd : DefaultRootWindow(display()); }
+
+/* What the stand-in keeps per DC: the window of one that GetDC made. */
+typedef struct dc { HDC hdc; Window window; struct dc *next; } dc;
+static dc *dcs;
+
+static dc *dc_of(HDC hdc)
+{
+    dc *d = dcs;
+    while (d && d->hdc != hdc)
+        d = d->next;
+    if (!d) {
+        d = calloc(1, sizeof *d);
+        d->hdc = hdc;
+        d->next = dcs;
+        dcs = d;
+    }
+    return d;
+}
+
+static void forget_dc(HDC hdc)
+{
+    for (dc **p = &dcs; *p; p = &(*p)->next)
+        if ((*p)->hdc == hdc) {
+            dc *d = *p;
+            *p = d->next;
+            free(d);
+            return;
+        }
+}
+
+/* An X error on a bad window is noted instead of ending the process. */
+static int note_error(Display *d, XErrorEvent *e) { x_error = e->error_code; return 0; }
+
+static int window_attributes(Window w, XWindowAttributes *a)
+{
+    XErrorHandler old = XSetErrorHandler(note_error);
+    x_error = 0;
+    int ok = XGetWindowAttributes(display(), w, a) && !x_error;
+    XSetErrorHandler(old);
+    return ok;
+}
+
+static uint32_t argb(uint32_t colorref)
+{
+    return 0xFF000000u | (colorref & 0xFF) << 16 | (colorref & 0xFF00) | (colorref >> 16 & 0xFF);
+}
+
+/* user32 */
+
+unsigned long GetDesktopWindow(void) { return DefaultRootWindow(display()); }
+
+HDC GetDC(unsigned long hwnd)
+{
+    HDC g = NULL;
+    if (!GdipCreateFromXDrawable_linux(window(hwnd), display(), &g))
+        dc_of(g)->window = window(hwnd);
+    return g;
+}
+
+int ReleaseDC(unsigned long hwnd, HDC hdc)
+{
+    forget_dc(hdc);
+    GdipDeleteGraphics(hdc);
+    XFlush(display());
+    return 1;
+}
+
+int GetWindowRect(unsigned long hwnd, RECT *rect)
+{
+    XWindowAttributes a;
+    Window child;
+    if (!window_attributes(window(hwnd), &a))
+        return 0;
+    XTranslateCoordinates(dpy, window(hwnd), a.root, 0, 0, &rect->left, &rect->top, &child);
+    rect->right = rect->left + a.width;
+    rect->bottom = rect->top + a.height;
+    return 1;
+}
+
+int InvalidateRect(unsigned long hwnd, void *rect, int erase)
+{
+    XWindowAttributes a;
+    if (!window_attributes(window(hwnd), &a))
+        return 0;
+    XClearArea(dpy, window(hwnd), 0, 0, 0, 0, True);
+    XFlush(dpy);
+    return 1;
+}
+
+int PrintWindow(unsigned long hwnd, HDC hdc, int flags)
+{
+    XWindowAttributes a;
+    HDC src;
+    if (!window_attributes(window(hwnd), &a) || GdipCreateFromXDrawable_linux(window(hwnd), dpy, &src))
+        return 0;
+    BitBlt(hdc, 0, 0, a.width, a.height, src, 0, 0, SRCCOPY);
+    GdipDeleteGraphics(src);
+    return 1;
+}
+
+int SendMessage(unsigned long hwnd, int msg, HDC wparam, int lparam)
+{
+    return msg == WM_PRINTCLIENT ? PrintWindow(hwnd, wparam, lparam) : 0;
+}
+
+/* Global hotkeys: grabbed on the root window by a thread with its own X connection, each press
+ * posted to the window as WM_HOTKEY through Mono's Windows Forms' post-message client message. */
+typedef struct hotkey { unsigned long hwnd; int id; unsigned mods; KeyCode key; struct hotkey *next; } hotkey;
+static hotkey *hotkeys;
+static Display *hotkey_dpy;
+static const unsigned lock_masks[] = { 0, LockMask, Mod2Mask, LockMask | Mod2Mask };
+
+static void *hotkey_thread(void *unused)
+{
+    struct pollfd fd = { ConnectionNumber(hotkey_dpy), POLLIN, 0 };
+    for (;;) {
+        pthread_mutex_lock(&lock);
+        while (XPending(hotkey_dpy)) {
+            XEvent e;
+            XNextEvent(hotkey_dpy, &e);
+            for (hotkey *h = hotkeys; h && e.type == KeyPress; h = h->next)
+                if (h->key == e.xkey.keycode && h->mods == (e.xkey.state & ~(LockMask | Mod2Mask))) {
+                    XEvent m = { 0 };
+                    m.xclient.type = ClientMessage;
+                    m.xclient.window = h->hwnd;
+                    m.xclient.message_type = XInternAtom(hotkey_dpy, "_SWF_PostMessageAtom", False);
+                    m.xclient.format = 32;
+                    m.xclient.data.l[0] = h->hwnd;
+                    m.xclient.data.l[1] = WM_HOTKEY;
+                    m.xclient.data.l[2] = h->id;
+                    XSendEvent(hotkey_dpy, h->hwnd, False, NoEventMask, &m);
+                }
+        }
+        XFlush(hotkey_dpy);
+        pthread_mutex_unlock(&lock);
+        poll(&fd, 1, 50);
+    }
+    return NULL;
+}
+
+static void grab(hotkey *h, int on)
+{
+    XErrorHandler old = XSetErrorHandler(note_error);
+    for (int i = 0; i < 4; i++)
+        if (on)
+            XGrabKey(hotkey_dpy, h->key, h->mods | lock_masks[i], DefaultRootWindow(hotkey_dpy), False, GrabModeAsync, GrabModeAsync);
+        else
+            XUngrabKey(hotkey_dpy, h->key, h->mods | lock_masks[i], DefaultRootWindow(hotkey_dpy));
+    XSync(hotkey_dpy, False);
+    XSetErrorHandler(old);
+}
+
+int RegisterHotKey(unsigned long hwnd, int id, int mods, int vk)
+{
+    KeySym sym = vk >= 'A' && vk <= 'Z' ? XK_a + vk - 'A' : vk >= '0' && vk <= '9' ? XK_0 + vk - '0'
+               : vk >= 0x70 && vk <= 0x87 ? XK_F1 + vk - 0x70 : NoSymbol;
+    int ok = 0;
+    pthread_mutex_lock(&lock);
+    if (!hotkey_dpy && (hotkey_dpy = XOpenDisplay(NULL))) {
+        pthread_t thread;
+        pthread_create(&thread, NULL, hotkey_thread, NULL);
+    }
+    hotkey *h = calloc(1, sizeof *h);
+    h->hwnd = hwnd;
+    h->id = id;
+    h->mods = (mods & 1 ? Mod1Mask : 0) | (mods & 2 ? ControlMask : 0) | (mods & 4 ? ShiftMask : 0) | (mods & 8 ? Mod4Mask : 0);
+    h->key = sym == NoSymbol || !hotkey_dpy ? 0 : XKeysymToKeycode(hotkey_dpy, sym);
+    ok = h->key != 0;
+    for (hotkey *o = hotkeys; o && ok; o = o->next)
+        ok = o->key != h->key || o->mods != h->mods;
+    if (ok) {
+        x_error = 0;
+        grab(h, 1);
+        ok = !x_error;
+    }
+    if (ok) {
+        h->next = hotkeys;
+        hotkeys = h;
+    } else {
+        free(h);
+    }
+    pthread_mutex_unlock(&lock);
+    return ok;
+}
+
+int UnregisterHotKey(unsigned int hwnd, int id)
+{
+    int found = 0;
+    pthread_mutex_lock(&lock);
+    for (hotkey **p = &hotkeys; *p; p = &(*p)->next)
+        if ((unsigned int)(*p)->hwnd == hwnd && (*p)->id == id) {
+            hotkey *h = *p;
+            grab(h, 0);
+            *p = h->next;
+            free(h);
+            found = 1;
+            break;
+        }
+    pthread_mutex_unlock(&lock);
+    return found;
+}
+
+/* gdi32 */
+
+int SetPixel(HDC hdc, int x, int y, int colorref)
+{
+    HDC g;
+    void *brush;
+    if (GdipCreateFromHDC(hdc, &g))
+        return -1;
+    GdipCreateSolidFill(argb(colorref), &brush);
+    GdipFillRectangleI(g, brush, x, y, 1, 1);
+    GdipDeleteBrush(brush);
+    GdipDeleteGraphics(g);
+    if (dpy)
+        XFlush(dpy);
+    return colorref;
+}
+
+uint32_t GetPixel(HDC hdc, int x, int y)
+{
+    HDC g, pixel;
+    RectF bounds;
+    XWindowAttributes a;
+    void *bitmap;
+    uint32_t c = 0;
+    Window w = dc_of(hdc)->window;
+    if (w) {
+        if (!window_attributes(w, &a))
+            return CLR_INVALID;
+        bounds = (RectF){ 0, 0, a.width, a.height };
+    } else {
+        if (GdipCreateFromHDC(hdc, &g))
+            return CLR_INVALID;
+        GdipGetVisibleClipBounds(g, &bounds);
+        GdipDeleteGraphics(g);
+    }
+    if (x < bounds.x || y < bounds.y || x >= bounds.x + bounds.width || y >= bounds.y + bounds.height)
+        return CLR_INVALID;
+    GdipCreateBitmapFromScan0(1, 1, 0, ARGB32, NULL, &bitmap);
+    GdipGetImageGraphicsContext(bitmap, &pixel);
+    BitBlt(pixel, 0, 0, 1, 1, hdc, x, y, SRCCOPY);
+    GdipDeleteGraphics(pixel);
+    GdipBitmapGetPixel(bitmap, 0, 0, &c);
+    GdipDisposeImage(bitmap);
+    return (c & 0xFF) << 16 | (c & 0xFF00) | (c >> 16 & 0xFF);
+}
