@@ -5,13 +5,18 @@
  * is an X window id, 0 being the root. */
 #include <X11/Xlib.h>
 #include <X11/keysym.h>
+#include <fontconfig/fontconfig.h>
+#include <math.h>
 #include <poll.h>
 #include <pthread.h>
 #include <stdint.h>
 #include <stdlib.h>
+#include <string.h>
 
 typedef void *HDC;
 typedef struct { int left, top, right, bottom; } RECT;
+typedef struct { int cx, cy; } SIZE;
+typedef struct { int x, y, width, height; } Rect;
 typedef struct { float x, y, width, height; } RectF;
 typedef struct { uint32_t version; void *callback; int no_thread, no_codecs; } StartupInput;
 
@@ -28,9 +33,41 @@ int GdipCreateBitmapFromScan0(int width, int height, int stride, int format, voi
 int GdipGetImageGraphicsContext(void *image, HDC *graphics);
 int GdipBitmapGetPixel(void *bitmap, int x, int y, uint32_t *argb);
 int GdipDisposeImage(void *image);
+int GdipSetClipRectI(HDC graphics, int x, int y, int width, int height, int mode);
+int GdipSetClipRegion(HDC graphics, void *region, int mode);
+int GdipCreateRegionRectI(const Rect *rect, void **region);
+int GdipCloneRegion(void *region, void **clone);
+int GdipIsEmptyRegion(void *region, HDC graphics, int *empty);
+int GdipFillRegion(HDC graphics, void *brush, void *region);
+int GdipDeleteRegion(void *region);
+int GdipStringFormatGetGenericTypographic(void **format);
+int GdipCloneStringFormat(void *format, void **clone);
+int GdipSetStringFormatFlags(void *format, int flags);
+int GdipSetStringFormatAlign(void *format, int align);
+int GdipSetStringFormatLineAlign(void *format, int align);
+int GdipSetStringFormatTrimming(void *format, int trimming);
+int GdipDeleteStringFormat(void *format);
+int GdipMeasureString(HDC graphics, const uint16_t *text, int length, void *font, const RectF *layout, void *format,
+                      RectF *box, int *fitted, int *lines);
+int GdipDrawString(HDC graphics, const uint16_t *text, int length, void *font, const RectF *layout, void *format, void *brush);
 int BitBlt(HDC dest, int x, int y, int width, int height, HDC src, int xsrc, int ysrc, uint32_t rop);
 
+/* glib */
+uint16_t *g_utf8_to_utf16(const char *str, long len, long *read, long *written, void **error);
+void g_free(void *mem);
+
 #define SRCCOPY 0xCC0020
+#define ETO_OPAQUE 2
+#define ETO_CLIPPED 4
+#define DT_CENTER 1
+#define DT_RIGHT 2
+#define DT_VCENTER 4
+#define DT_BOTTOM 8
+#define DT_WORDBREAK 0x10
+#define DT_SINGLELINE 0x20
+#define DT_NOCLIP 0x100
+#define DT_CALCRECT 0x400
+#define DT_END_ELLIPSIS 0x8000
 #define ARGB32 0x26200A
 #define CLR_INVALID 0xFFFFFFFFu
 #define WM_HOTKEY 0x312
@@ -53,8 +90,9 @@ static Display *display(void)
 
 static Window window(unsigned long hwnd) { return hwnd ? hwnd : DefaultRootWindow(display()); }
 
-/* What the stand-in keeps per DC: the window of one that GetDC made. */
-typedef struct dc { HDC hdc; Window window; struct dc *next; } dc;
+/* What the stand-in keeps per DC: the selected font, the text colour (a COLORREF), the background
+ * mode and the clip region; the window of one that GetDC made, the bitmap of a memory DC. */
+typedef struct dc { HDC hdc; void *font; uint32_t color; int bkmode; void *clip; Window window; void *bitmap; struct dc *next; } dc;
 static dc *dcs;
 
 static dc *dc_of(HDC hdc)
@@ -65,6 +103,7 @@ static dc *dc_of(HDC hdc)
     if (!d) {
         d = calloc(1, sizeof *d);
         d->hdc = hdc;
+        d->bkmode = 2;
         d->next = dcs;
         dcs = d;
     }
@@ -77,6 +116,8 @@ static void forget_dc(HDC hdc)
         if ((*p)->hdc == hdc) {
             dc *d = *p;
             *p = d->next;
+            if (d->clip)
+                GdipDeleteRegion(d->clip);
             free(d);
             return;
         }
@@ -97,6 +138,40 @@ static int window_attributes(Window w, XWindowAttributes *a)
 static uint32_t argb(uint32_t colorref)
 {
     return 0xFF000000u | (colorref & 0xFF) << 16 | (colorref & 0xFF00) | (colorref >> 16 & 0xFF);
+}
+
+/* A new graphics that draws on what the DC draws on, within the DC's clip region. */
+static HDC draw_on(HDC hdc)
+{
+    HDC g;
+    if (GdipCreateFromHDC(hdc, &g))
+        return NULL;
+    if (dc_of(hdc)->clip)
+        GdipSetClipRegion(g, dc_of(hdc)->clip, 0);
+    return g;
+}
+
+static void drawn(HDC g)
+{
+    GdipDeleteGraphics(g);
+    if (dpy)
+        XFlush(dpy);
+}
+
+static void fill(HDC g, uint32_t color, int x, int y, int width, int height)
+{
+    void *brush;
+    GdipCreateSolidFill(color, &brush);
+    GdipFillRectangleI(g, brush, x, y, width, height);
+    GdipDeleteBrush(brush);
+}
+
+static uint16_t *utf16(const char *str, int len, int *n)
+{
+    long written = 0;
+    uint16_t *text = g_utf8_to_utf16(str ? str : "", -1, NULL, &written, NULL);
+    *n = len >= 0 && len < written ? len : written;
+    return text;
 }
 
 /* user32 */
@@ -258,16 +333,11 @@ int UnregisterHotKey(unsigned int hwnd, int id)
 
 int SetPixel(HDC hdc, int x, int y, int colorref)
 {
-    HDC g;
-    void *brush;
-    if (GdipCreateFromHDC(hdc, &g))
+    HDC g = draw_on(hdc);
+    if (!g)
         return -1;
-    GdipCreateSolidFill(argb(colorref), &brush);
-    GdipFillRectangleI(g, brush, x, y, 1, 1);
-    GdipDeleteBrush(brush);
-    GdipDeleteGraphics(g);
-    if (dpy)
-        XFlush(dpy);
+    fill(g, argb(colorref), x, y, 1, 1);
+    drawn(g);
     return colorref;
 }
 
@@ -298,4 +368,229 @@ uint32_t GetPixel(HDC hdc, int x, int y)
     GdipBitmapGetPixel(bitmap, 0, 0, &c);
     GdipDisposeImage(bitmap);
     return (c & 0xFF) << 16 | (c & 0xFF00) | (c >> 16 & 0xFF);
+}
+
+/* Objects that the stand-in made: regions, brushes and memory DCs. */
+typedef struct object { void *handle; char kind; struct object *next; } object;
+static object *objects;
+
+static void *made(void *handle, char kind)
+{
+    object *o = calloc(1, sizeof *o);
+    o->handle = handle;
+    o->kind = kind;
+    o->next = objects;
+    objects = o;
+    return handle;
+}
+
+int DeleteObject(void *handle)
+{
+    for (object **p = &objects; *p; p = &(*p)->next)
+        if ((*p)->handle == handle) {
+            object *o = *p;
+            if (o->kind == 'r')
+                GdipDeleteRegion(handle);
+            else if (o->kind == 'b')
+                GdipDeleteBrush(handle);
+            else {
+                void *bitmap = dc_of(handle)->bitmap;
+                forget_dc(handle);
+                GdipDeleteGraphics(handle);
+                GdipDisposeImage(bitmap);
+            }
+            *p = o->next;
+            free(o);
+            break;
+        }
+    return 1;
+}
+
+void *CreateRectRgn(int left, int top, int right, int bottom)
+{
+    Rect rect = { left, top, right - left, bottom - top };
+    void *region = NULL;
+    display();
+    GdipCreateRegionRectI(&rect, &region);
+    return region ? made(region, 'r') : NULL;
+}
+
+void *CreateSolidBrush(int colorref)
+{
+    void *brush = NULL;
+    display();
+    GdipCreateSolidFill(argb(colorref), &brush);
+    return brush ? made(brush, 'b') : NULL;
+}
+
+HDC CreateCompatibleDC(HDC hdc)
+{
+    void *bitmap;
+    HDC g;
+    display();
+    if (GdipCreateBitmapFromScan0(1, 1, 0, ARGB32, NULL, &bitmap))
+        return NULL;
+    GdipGetImageGraphicsContext(bitmap, &g);
+    dc_of(g)->bitmap = bitmap;
+    return made(g, 'd');
+}
+
+int FillRgn(HDC hdc, void *region, void *brush)
+{
+    HDC g = draw_on(hdc);
+    int ok = g && !GdipFillRegion(g, brush, region);
+    if (g)
+        drawn(g);
+    return ok;
+}
+
+int SelectClipRgn(HDC hdc, void *region)
+{
+    dc *d = dc_of(hdc);
+    HDC g;
+    int empty = 0;
+    if (d->clip)
+        GdipDeleteRegion(d->clip);
+    d->clip = NULL;
+    if (region && !GdipCloneRegion(region, &d->clip) && (g = draw_on(hdc))) {
+        GdipIsEmptyRegion(d->clip, g, &empty);
+        GdipDeleteGraphics(g);
+    }
+    return empty ? 1 : 2;
+}
+
+int SetBkMode(HDC hdc, int mode)
+{
+    int old = dc_of(hdc)->bkmode;
+    dc_of(hdc)->bkmode = mode;
+    return old;
+}
+
+int SetTextColor(HDC hdc, int colorref)
+{
+    int old = dc_of(hdc)->color;
+    dc_of(hdc)->color = colorref;
+    return old;
+}
+
+void *SelectObject(HDC hdc, void *font)
+{
+    void *old = dc_of(hdc)->font;
+    dc_of(hdc)->font = font;
+    return old;
+}
+
+int GetTextExtentPoint32(HDC hdc, const char *str, int len, SIZE *size)
+{
+    RectF layout = { 0 }, box = { 0 };
+    void *format;
+    int n;
+    uint16_t *text = utf16(str, len, &n);
+    HDC g = draw_on(hdc);
+    int ok = g && !GdipStringFormatGetGenericTypographic(&format)
+             && !GdipMeasureString(g, text, n, dc_of(hdc)->font, &layout, format, &box, NULL, NULL);
+    if (g)
+        GdipDeleteGraphics(g);
+    g_free(text);
+    size->cx = ceilf(box.width);
+    size->cy = ceilf(box.height);
+    return ok;
+}
+
+int ExtTextOut(HDC hdc, int x, int y, int options, RECT *rect, const char *str, int len, void *dx)
+{
+    RectF at = { x, y, 0, 0 };
+    void *format, *brush;
+    int n;
+    HDC g = draw_on(hdc);
+    if (!g)
+        return 0;
+    if (rect && options & ETO_CLIPPED)
+        GdipSetClipRectI(g, rect->left, rect->top, rect->right - rect->left, rect->bottom - rect->top, 1);
+    if (rect && options & ETO_OPAQUE)
+        fill(g, 0xFFFFFFFF, rect->left, rect->top, rect->right - rect->left, rect->bottom - rect->top);
+    uint16_t *text = utf16(str, len, &n);
+    GdipStringFormatGetGenericTypographic(&format);
+    GdipCreateSolidFill(argb(dc_of(hdc)->color), &brush);
+    GdipDrawString(g, text, n, dc_of(hdc)->font, &at, format, brush);
+    GdipDeleteBrush(brush);
+    g_free(text);
+    drawn(g);
+    return 1;
+}
+
+/* user32's DrawText, through a GDI+ string format made from the flags. */
+int DrawText(HDC hdc, const char *str, int len, RECT *rect, int flags)
+{
+    RectF layout = { rect->left, rect->top, rect->right - rect->left, rect->bottom - rect->top }, box = { 0 };
+    void *typographic, *format, *brush;
+    int n;
+    HDC g = draw_on(hdc);
+    if (!g)
+        return 0;
+    uint16_t *text = utf16(str, len, &n);
+    for (int i = 0; i < n && flags & DT_SINGLELINE; i++)
+        if (text[i] == '\r' || text[i] == '\n')
+            text[i] = ' ';
+    GdipStringFormatGetGenericTypographic(&typographic);
+    GdipCloneStringFormat(typographic, &format);
+    GdipSetStringFormatFlags(format, 0x4 | 0x2000 | (flags & DT_NOCLIP ? 0x4000 : 0) | (flags & DT_WORDBREAK ? 0 : 0x1000));
+    GdipSetStringFormatAlign(format, flags & DT_CENTER ? 1 : flags & DT_RIGHT ? 2 : 0);
+    GdipSetStringFormatLineAlign(format, flags & DT_VCENTER ? 1 : flags & DT_BOTTOM ? 2 : 0);
+    GdipSetStringFormatTrimming(format, flags & DT_END_ELLIPSIS ? 3 : 0);
+    if (flags & DT_CALCRECT) {
+        layout.width = flags & DT_WORDBREAK ? layout.width : 0;
+        layout.height = 0;
+    }
+    GdipMeasureString(g, text, n, dc_of(hdc)->font, &layout, format, &box, NULL, NULL);
+    if (flags & DT_CALCRECT) {
+        rect->right = rect->left + ceilf(box.width);
+        rect->bottom = rect->top + ceilf(box.height);
+    } else {
+        GdipCreateSolidFill(argb(dc_of(hdc)->color), &brush);
+        GdipDrawString(g, text, n, dc_of(hdc)->font, &layout, format, brush);
+        GdipDeleteBrush(brush);
+    }
+    GdipDeleteStringFormat(format);
+    g_free(text);
+    drawn(g);
+    return ceilf(box.height);
+}
+
+/* Private fonts: fontconfig's application fonts, rebuilt without a file when it is removed. */
+typedef struct font_file { char *path; struct font_file *next; } font_file;
+static font_file *font_files;
+
+static int application_fonts(void)
+{
+    FcFontSet *set = FcConfigGetFonts(NULL, FcSetApplication);
+    return set ? set->nfont : 0;
+}
+
+int AddFontResource(const char *path)
+{
+    int before = application_fonts();
+    if (!FcConfigAppFontAddFile(NULL, (const FcChar8 *)path) || application_fonts() == before)
+        return 0;
+    font_file *f = calloc(1, sizeof *f);
+    f->path = strdup(path);
+    f->next = font_files;
+    font_files = f;
+    return application_fonts() - before;
+}
+
+int RemoveFontResource(const char *path)
+{
+    for (font_file **p = &font_files; *p; p = &(*p)->next)
+        if (!strcmp((*p)->path, path)) {
+            font_file *f = *p;
+            *p = f->next;
+            free(f->path);
+            free(f);
+            FcConfigAppFontClear(NULL);
+            for (f = font_files; f; f = f->next)
+                FcConfigAppFontAddFile(NULL, (const FcChar8 *)f->path);
+            return 1;
+        }
+    return 0;
 }
