@@ -4,6 +4,13 @@
  * the library declares. A DC is a libgdiplus graphics (what Mono's Graphics.GetHdc returns); a window
  * is an X window id, 0 being the root. */
 #include <X11/Xlib.h>
+#include <errno.h>
+#include <fcntl.h>
+#include <stdio.h>
+#include <sys/file.h>
+#include <sys/statvfs.h>
+#include <sys/vfs.h>
+#include <time.h>
 #include <X11/keysym.h>
 #include <fontconfig/fontconfig.h>
 #include <math.h>
@@ -593,4 +600,106 @@ int RemoveFontResource(const char *path)
             return 1;
         }
     return 0;
+}
+
+/* kernel32. Paths: "C:" and "C:\\" stand for "/", a path that begins with "/" is used as it is, and
+ * other drive letters don't exist. */
+static int path_of(const char *path, char *out, size_t size)
+{
+    if (path && path[0] == '/')
+        snprintf(out, size, "%s", path);
+    else if (path && (path[0] == 'C' || path[0] == 'c') && path[1] == ':' && (!path[2] || (path[2] == '\\' && !path[3])))
+        snprintf(out, size, "/");
+    else
+        return 0;
+    return 1;
+}
+
+int GetDiskFreeSpaceEx(const char *path, int64_t *available, int64_t *total, int64_t *free)
+{
+    char p[4096];
+    struct statvfs s;
+    if (!path_of(path, p, sizeof p) || statvfs(p, &s))
+        return 0;
+    *available = (int64_t)s.f_bavail * s.f_frsize;
+    *total = (int64_t)s.f_blocks * s.f_frsize;
+    *free = (int64_t)s.f_bfree * s.f_frsize;
+    return 1;
+}
+
+int GetDriveType(const char *root)
+{
+    char p[4096];
+    struct statfs s;
+    if (!path_of(root, p, sizeof p) || statfs(p, &s))
+        return 1;
+    return s.f_type == 0x01021994 ? 6 : 3;
+}
+
+/* The volume's name: the last part of the device mounted there. */
+int64_t GetVolumeInformation(const char *path, char *name, int64_t size, int64_t serial, int64_t length, int64_t flags,
+                             char *system, int64_t system_size)
+{
+    char p[4096], device[4096], dir[4096];
+    int found = 0;
+    FILE *mounts;
+    if (!path_of(path, p, sizeof p) || !(mounts = fopen("/proc/mounts", "r")))
+        return 0;
+    while (fscanf(mounts, "%4095s %4095s %*[^\n]", device, dir) == 2)
+        if (!strcmp(dir, p)) {
+            snprintf(name, size, "%s", strrchr(device, '/') ? strrchr(device, '/') + 1 : device);
+            found = 1;
+        }
+    fclose(mounts);
+    return found;
+}
+
+int GetWindowsDirectoryA(char *buffer, int size)
+{
+    const char *dir = getenv("WINDIR") ? getenv("WINDIR") : "C:\\Windows";
+    int n = strlen(dir);
+    if (n >= size)
+        return n + 1;
+    memcpy(buffer, dir, n + 1);
+    return n;
+}
+
+void RtlZeroMemory(void *destination, int length) { memset(destination, 0, length); }
+
+/* There are no short names: the long one is copied. */
+int GetShortPathName(const char *long_path, char *short_path, int size)
+{
+    int n = strlen(long_path);
+    if (n >= size)
+        return n + 1;
+    memcpy(short_path, long_path, n + 1);
+    return n;
+}
+
+/* A named mutex, held until the process ends: a lock on a file under /tmp named after it. */
+int CreateMutexA(int64_t attributes, int owner, const char *name)
+{
+    char path[4096];
+    snprintf(path, sizeof path, "/tmp/%s.mutex", name);
+    for (char *c = path + 5; *c; c++)
+        if (*c == '/')
+            *c = '_';
+    int fd = open(path, O_RDWR | O_CREAT, 0666);
+    if (fd < 0)
+        return 0;
+    errno = flock(fd, LOCK_EX | LOCK_NB) ? 183 : 0;
+    return fd;
+}
+
+void Sleep(int milliseconds)
+{
+    struct timespec t = { milliseconds / 1000, milliseconds % 1000 * 1000000L };
+    nanosleep(&t, NULL);
+}
+
+uint32_t GetTickCount(void)
+{
+    struct timespec t;
+    clock_gettime(CLOCK_MONOTONIC, &t);
+    return t.tv_sec * 1000 + t.tv_nsec / 1000000;
 }
