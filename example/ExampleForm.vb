@@ -1,7 +1,3 @@
-Imports System.Drawing
-Imports System.Drawing.Imaging
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' A short example that uses the library on what it shows: a global hotkey, a fitted caption,
 ''' drive C and the Windows directory, and the form's and the screen's images saved as PNG files.

@@ -1,5 +1,3 @@
-Imports System.Runtime.InteropServices
-
 Public Class Structures
 
     <StructLayout(LayoutKind.Sequential)> _

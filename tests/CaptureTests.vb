@@ -1,7 +1,3 @@
-Imports System.Drawing
-Imports System.Windows.Forms
-Imports Xunit
-
 Public Class CaptureTests
 
     <Fact>

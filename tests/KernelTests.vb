@@ -1,6 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports Xunit
-
 Public Class KernelTests
 
     <Fact>

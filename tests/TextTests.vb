@@ -1,7 +1,3 @@
-Imports System.Drawing
-Imports System.Windows.Forms
-Imports Xunit
-
 Public Class TextTests
 
     Private Shared ReadOnly TextFont As New Font("DejaVu Sans", 14, FontStyle.Bold, GraphicsUnit.Pixel)
