@@ -6,10 +6,13 @@ Public Class HotKey
 
     Private _parentForm As Form
     Private _hotKeyId As Integer
-    Public ReadOnly Property ParentForm() As Form
+    Public Property ParentForm() As Form
         Get
             Return _parentForm
         End Get
+        Set(ByVal value As Form)
+            _parentForm = value
+        End Set
     End Property
     Public ReadOnly Property HotKeyId() As Integer
         Get

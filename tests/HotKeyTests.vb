@@ -36,6 +36,10 @@ Public Class HotKeyTests
             Assert.False(form.HotKey.IsEnabled)
             Assert.False(PressAndWait("ctrl+alt+h", Function() presses > 1))
             form.HotKey.Dispose()
+
+            Using later As New HotKey With {.ParentForm = form, .HotKey = Keys.J, .Modifiers = Keys.Control}
+                Assert.True(later.Enable())
+            End Using
         End Using
     End Sub
 
