@@ -249,6 +249,7 @@ Public Class Gdi32
         End If
         User32.UnsafeNativeMethods.PrintWindow(ctl.Handle, hdc, Flags)
         TargetGraphics.ReleaseHdc(hdc)
+        TargetGraphics.Dispose()
         Return TargetBmp
     End Function
 
@@ -266,6 +267,7 @@ Public Class Gdi32
         Dim hdc As IntPtr = TargetGraphics.GetHdc
         User32.UnsafeNativeMethods.SendMessage(ctl.Handle, &H317, hdc, Flags)
         TargetGraphics.ReleaseHdc(hdc)
+        TargetGraphics.Dispose()
         Return TargetBmp
 
     End Function
