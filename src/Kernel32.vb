@@ -134,7 +134,7 @@ Public Class Kernel32
     Public Shared Function GetFreeDiskSpace(ByVal Drive As String) As FreeDiskSpace
         Dim returnclass As FreeDiskSpace = New FreeDiskSpace
         If Drive.EndsWith(":\") = False Then
-            Drive &= ":\"
+            Drive &= If(Drive.EndsWith(":"), "\", ":\")
         End If
 
         Dim freeuserB As Long
