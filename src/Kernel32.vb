@@ -31,8 +31,8 @@ Public Class Kernel32
         ''' <param name="lpName">Points to a null-terminated string specifying the name of the mutex object. The name is limited to MAX_PATH characters. Name comparison is case sensitive. If lpName matches the name of an existing named Mutex Object, the bInitialOwner parameter is ignored.</param>
         ''' <returns>if the call succeeds, the return value is a handle to the mutex object. If lpName matches that of an existing Mutex Object, the actual Mutex handle is returned. To determine whether an existing Mutex Object is opened, call GetLastError; a return value of ERROR_ALREADY_EXISTS indicates that the Mutex Object already exists.</returns>
         ''' <remarks>The calling thread uses a handle of the created mutex when it calls one of the Wait Functions functions to gain ownership of the mutex object.</remarks>
-        <DllImport("kernel32.dll", EntryPoint:="CreateMutexA", SetLastError:=True, CharSet:=CharSet.Auto)> _
-        Public Shared Function CreateMutex(ByVal lpMutexAttributes As Long, ByVal bInitialOwner As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpName As String) As Integer
+        <DllImport("kernel32.dll", EntryPoint:="CreateMutexA", SetLastError:=True, CharSet:=CharSet.Ansi)> _
+        Public Shared Function CreateMutex(ByVal lpMutexAttributes As IntPtr, ByVal bInitialOwner As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpName As String) As IntPtr
         End Function
 
 

@@ -677,7 +677,7 @@ int GetShortPathName(const char *long_path, char *short_path, int size)
 }
 
 /* A named mutex, held until the process ends: a lock on a file under /tmp named after it. */
-int CreateMutexA(int64_t attributes, int owner, const char *name)
+intptr_t CreateMutexA(void *attributes, int owner, const char *name)
 {
     char path[4096];
     snprintf(path, sizeof path, "/tmp/%s.mutex", name);

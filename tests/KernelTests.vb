@@ -20,7 +20,7 @@ Public Class KernelTests
     <Fact>
     Public Sub HelpsTheProcess()
         Dim name As String = "VellaZaTests" & Diagnostics.Process.GetCurrentProcess.Id
-        Assert.NotEqual(0, Kernel32.UnsafeNativeMethods.CreateMutex(0, 1, name))
+        Assert.NotEqual(IntPtr.Zero, Kernel32.UnsafeNativeMethods.CreateMutex(0, 1, name))
         Assert.NotEqual(183, Marshal.GetLastWin32Error)
         Kernel32.UnsafeNativeMethods.CreateMutex(0, 1, name)
         Assert.Equal(183, Marshal.GetLastWin32Error)
