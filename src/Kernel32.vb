@@ -64,13 +64,13 @@ Public Class Kernel32
         Public Shared Function GetVolumeInformation( _
         ByVal strPathName As String, _
         ByVal strVolumeNameBuffer As System.Text.StringBuilder, _
-        ByVal lngVolumeNameSize As Long, _
-        ByVal lngVolumeSerialNumber As Long, _
-        ByVal lngMaximumComponentLength As Long, _
-        ByVal lngFileSystemFlags As Long, _
+        ByVal lngVolumeNameSize As Integer, _
+        ByVal lngVolumeSerialNumber As IntPtr, _
+        ByVal lngMaximumComponentLength As IntPtr, _
+        ByVal lngFileSystemFlags As IntPtr, _
         ByVal strFileSystemNameBuffer As System.Text.StringBuilder, _
-        ByVal lngFileSystemNameSize As Long) _
-        As Long
+        ByVal lngFileSystemNameSize As Integer) _
+        As Integer
         End Function
         <DllImport("KERNEL32")> _
         Public Shared Function GetDiskFreeSpaceEx(ByVal Path As String, _

@@ -637,8 +637,8 @@ int GetDriveType(const char *root)
 }
 
 /* The volume's name: the last part of the device mounted there. */
-int64_t GetVolumeInformation(const char *path, char *name, int64_t size, int64_t serial, int64_t length, int64_t flags,
-                             char *system, int64_t system_size)
+int GetVolumeInformation(const char *path, char *name, int size, uint32_t *serial, uint32_t *length, uint32_t *flags,
+                         char *system, int system_size)
 {
     char p[4096], device[4096], dir[4096];
     int found = 0;
