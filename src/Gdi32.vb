@@ -279,8 +279,7 @@ Public Class Gdi32
     ''' <param name="color">Value to set the text color to.</param>
     ''' <returns></returns>
     Public Shared Function SetTextColor(ByVal hdc As IntPtr, ByVal color As System.Drawing.Color) As Integer
-        Dim textcol As Integer = RGB(CInt(color.R), CInt(color.G), CInt(color.B))
-        Return UnsafeNativeMethods.SetTextColor(hdc, textcol)
+        Return UnsafeNativeMethods.SetTextColor(hdc, RGB(color.R, color.G, color.B))
     End Function
 
     Public Shared Function GetTextExtent(ByVal hdc As IntPtr, ByVal str As String) _
@@ -291,9 +290,7 @@ Public Class Gdi32
         ' Compute extent of string
         UnsafeNativeMethods.GetTextExtentPoint32(hdc, str, str.Length, extent)
 
-        Dim ret As New Size(extent.cx, extent.cy)
-
-        Return ret
+        Return New Size(extent.cx, extent.cy)
 
     End Function
     Public Shared Function DeleteObject(ByVal hgdiobj As IntPtr) As Integer

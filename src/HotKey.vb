@@ -92,7 +92,7 @@ Public Class HotKey
                 m = m Or 8
             End If
 
-            IsEnabled = Win32.User32.UnsafeNativeMethods.RegisterHotkey(_parentForm.Handle, _hotKeyId, m, CInt(Me.HotKey))
+            IsEnabled = Win32.User32.UnsafeNativeMethods.RegisterHotkey(_parentForm.Handle, _hotKeyId, m, Me.HotKey)
         End If
 
         Return IsEnabled
